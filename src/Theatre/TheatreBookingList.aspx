@@ -1,4 +1,4 @@
-<%@ Page Title="" Language="VB" MasterPageFile="~/Theatre/TheatreMaster.master" AutoEventWireup="false" CodeFile="TheatreBookingList.aspx.vb" Inherits="Theatre_TheatreBookingList" %>
+<%@ Page Title="" Language="VB" MasterPageFile="~/Theatre/TheatreMaster.master" AutoEventWireup="false" CodeBehind="TheatreBookingList.aspx.vb" Inherits="Theatre_TheatreBookingList" %>
 
 <asp:Content ID="Content1" ContentPlaceHolderID="head" runat="Server">
     <style>
