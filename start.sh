@@ -35,7 +35,7 @@ sleep 1
 nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 > "$run/smtp.log" 2>&1 &
 echo $! > "$run/smtp.pid"
 
-PATH="$root/stubs:$PATH" MONO_IOMAP=all nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 \
+PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 \
   > "$run/fastcgi.log" 2>&1 &
 echo $! > "$run/fastcgi.pid"
 
