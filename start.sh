@@ -32,7 +32,7 @@ done
 sleep 1
 
 # the SMTP server prints each message it receives into .run/smtp.log
-nohup /usr/bin/python3 -m aiosmtpd -n -l 127.0.0.1:2525 > "$run/smtp.log" 2>&1 &
+nohup /usr/bin/python3 -u -m aiosmtpd -n -l 127.0.0.1:2525 > "$run/smtp.log" 2>&1 &
 echo $! > "$run/smtp.pid"
 
 PATH="$root/stubs:$PATH" nohup fastcgi-mono-server4 /applications=/:"$root/src" /socket=tcp:127.0.0.1:9000 \

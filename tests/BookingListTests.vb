@@ -12,14 +12,6 @@ Public Class BookingListTests
         _browser.SignIn(outlet.Code, outlet.HoCode)
     End Sub
 
-    Private Shared Function Fields(ByVal ParamArray pairs() As String) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i As Integer = 0 To pairs.Length - 1 Step 2
-            d(pairs(i)) = pairs(i + 1)
-        Next
-        Return d
-    End Function
-
     Private Shared Function DateText(ByVal days As Integer) As String
         Return Date.Today.AddDays(days).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
     End Function
@@ -50,7 +42,7 @@ Public Class BookingListTests
             ({"txtSurgery", "append"}, _outlet.IpBooking)}
         For Each search In searches
             _browser.GetPage(Browser.ListUrl)
-            _browser.PostBack("btnshow", Fields(search.Item1))
+            _browser.PostBack("btnshow", Browser.Fields(search.Item1))
             Assert.Equal({search.Item2}, _browser.Bookings())
             Assert.Contains("formatPtno();", _browser.Html)
         Next
@@ -58,23 +50,23 @@ Public Class BookingListTests
 
     <Fact>
     Public Sub SummaryFilterNarrowsTheListAndMarksItsBox()
-        _browser.PostBack("btnshow", Fields("hidfilter", "IPNO is NULL"))
+        _browser.PostBack("btnshow", Browser.Fields("hidfilter", "IPNO is NULL"))
         Assert.Equal({_outlet.OpBooking}, _browser.Bookings())
         Assert.Contains("$('div[id*=divopreq]').parent().find('.SummaryNote').css('background-color','orange');", _browser.Html)
-        _browser.PostBack("btnshow", Fields("hidfilter", "PTC_PTTYPE='VV'"))
+        _browser.PostBack("btnshow", Browser.Fields("hidfilter", "PTC_PTTYPE='VV'"))
         Assert.Equal({_outlet.OpBooking}, _browser.Bookings())
         Assert.Contains("$('div[id*=divVvipReq]')", _browser.Html)
     End Sub
 
     <Fact>
     Public Sub DateRangeListsItsBookingsAndWarnsOfBadDates()
-        _browser.PostBack("btnshow", Fields("hidFRMdt", DateText(9), "hidTOdt", DateText(11)))
+        _browser.PostBack("btnshow", Browser.Fields("hidFRMdt", DateText(9), "hidTOdt", DateText(11)))
         Assert.Equal({_outlet.LaterBooking}, _browser.Bookings())
         Assert.Contains("DrawDTCntrls('" & DateText(9) & "', '" & DateText(11) & "');", _browser.Html)
 
-        _browser.PostBack("btnshow", Fields("hidFRMdt", "32/01/2026"))
+        _browser.PostBack("btnshow", Browser.Fields("hidFRMdt", "32/01/2026"))
         Assert.Contains("ShowError('Warning','Invalid from date');", _browser.Html)
-        _browser.PostBack("btnshow", Fields("hidFRMdt", DateText(5), "hidTOdt", DateText(4)))
+        _browser.PostBack("btnshow", Browser.Fields("hidFRMdt", DateText(5), "hidTOdt", DateText(4)))
         Assert.Contains("ShowError('Warning','To date should be greater than or equal to from date');", _browser.Html)
     End Sub
 

@@ -48,6 +48,15 @@ Public Class Browser
         Return Take(_client.PostAsync(Url, New FormUrlEncodedContent(form)).Result)
     End Function
 
+    ''' <summary>Form fields from pairs of names and values.</summary>
+    Public Shared Function Fields(ByVal ParamArray pairs() As String) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i As Integer = 0 To pairs.Length - 1 Step 2
+            d(pairs(i)) = pairs(i + 1)
+        Next
+        Return d
+    End Function
+
     ''' <summary>Calls a page method of the booking list as the page's scripts do.</summary>
     Public Function PageMethod(ByVal method As String, ByVal json As String) As String
         Dim content As New StringContent(json, Text.Encoding.UTF8, "application/json")

@@ -9,14 +9,15 @@ Public Class Outlet
     Public ReadOnly Tag As String = Guid.NewGuid().ToString("N").Substring(0, 6).ToUpper()
     Public ReadOnly Code As String = "O" & Tag
     Public ReadOnly HoCode As String = "H" & Tag
+    Public ReadOnly DoctorEmail As String = "alan." & Tag.ToLower() & "@hospital.localhost"
     Public ReadOnly PatientBase As Integer = Random.Shared.Next(100000, 999999)
     Public ReadOnly IpBooking, OpBooking, LaterBooking As Long
 
     Public Sub New()
         Execute("INSERT INTO THEATRE VALUES (@p0, 'Theatre One', @p1, @p2), (@p3, 'Other Theatre', @p4, @p2)", "T" & Tag, Code, HoCode, "X" & Tag, "Y" & Tag)
         Execute("INSERT INTO SURMAST VALUES (@p0, 'APPENDECTOMY'), (@p1, 'KNEE REPLACEMENT')", "A" & Tag, "K" & Tag)
-        Execute("INSERT INTO DOCTOR VALUES (@p0, 'Dr. ', 'ALAN GREY', 'alan@hospital.localhost', @p2), (@p1, 'Dr. ', 'BETH STONE', 'beth@hospital.localhost', @p2)," &
-                " (@p3, NULL, 'GREGORY NOMAIL', NULL, @p2)", "DA" & Tag, "DB" & Tag, HoCode, "DC" & Tag)
+        Execute("INSERT INTO DOCTOR VALUES (@p0, 'Dr. ', 'ALAN GREY', @p4, @p2), (@p1, 'Dr. ', 'BETH STONE', 'beth@hospital.localhost', @p2)," &
+                " (@p3, NULL, 'GREGORY NOMAIL', NULL, @p2)", "DA" & Tag, "DB" & Tag, HoCode, "DC" & Tag, DoctorEmail)
         Execute("INSERT INTO NURSE VALUES (@p0, 'CLARA NIGHTINGALE', 'clara@hospital.localhost', @p1)", "N" & Tag, HoCode)
         Execute("INSERT INTO PATIENT VALUES (@p0, 'JOHN SMITH', 'M', '1980-05-03', 'VI'), (@p1, 'MARY JONES', 'F', '1990-01-10', 'VV'), (@p2, 'PETER LATE', 'M', '1970-02-02', 'NO')",
                 PatientNo(1), PatientNo(2), PatientNo(3))
@@ -57,12 +58,17 @@ Public Class Outlet
         End Using
     End Function
 
-    ''' <summary>The site's own connection string, from src/web.config.</summary>
-    Private Shared Function ConnectionString() As String
+    ''' <summary>The folder of the project's clone.</summary>
+    Public Shared Function Root() As String
         Dim dir As New DirectoryInfo(AppContext.BaseDirectory)
         Do Until File.Exists(Path.Combine(dir.FullName, "src", "web.config"))
             dir = dir.Parent
         Loop
-        Return XDocument.Load(Path.Combine(dir.FullName, "src", "web.config")).Descendants("add").First(Function(e) e.Attribute("name")?.Value = "ConnectionString").Attribute("connectionString").Value
+        Return dir.FullName
+    End Function
+
+    ''' <summary>The site's own connection string, from src/web.config.</summary>
+    Private Shared Function ConnectionString() As String
+        Return XDocument.Load(Path.Combine(Root(), "src", "web.config")).Descendants("add").First(Function(e) e.Attribute("name")?.Value = "ConnectionString").Attribute("connectionString").Value
     End Function
 End Class

@@ -46,6 +46,7 @@ Public Class GenFunction
         Try
             Using msg As New MailMessage(ConfigurationManager.AppSettings("MailFrom"), toAddress, subject, htmlBody)
                 msg.IsBodyHtml = True
+                msg.BodyEncoding = Text.Encoding.UTF8
                 If ccAddress.Trim.Length > 0 Then msg.CC.Add(ccAddress)
                 If bccAddress.Trim.Length > 0 Then msg.Bcc.Add(bccAddress)
                 Dim client As New SmtpClient(ConfigurationManager.AppSettings("SmtpHost"), CInt(ConfigurationManager.AppSettings("SmtpPort")))

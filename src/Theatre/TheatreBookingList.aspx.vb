@@ -219,7 +219,7 @@ Public Class Theatre_TheatreBookingList
         Return CDate(obj).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
         Dim labBll As New LabResultBLL
         Dim dt As New DataTable
