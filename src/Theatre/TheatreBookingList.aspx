@@ -257,7 +257,7 @@
 
                     </div>
                     <div class="divSummery">
-                        <div class="SummaryMain" onclick="activateFilterSearch(this,'PTC_PTTYPE=\'VI\'');">
+                        <div class="SummaryMain" onclick="activateFilterSearch(this,'PTC_PTTYPE=\'VV\'');">
                             <div id="divVvipReq" runat="server" class="SummaryCount">0</div>
                         <div class="SummaryNote">VVIP Requests</div>
                         <asp:RadioButton ID="radVvip" ApplyStyleSheetSkin="true" GroupName="Summery" runat="server" Style="display: none;" />
@@ -324,6 +324,15 @@
                                 </td>
                                 <td>
                                     <asp:Label runat="server" ApplyStyleSheetSkin="true" ID="LBLerrEmail" CssClass="UserName" Style="padding: 5px; font-size: 8pt; color: #000;">Note : Those who have e-mail are available in drop down</asp:Label>
+                                </td>
+                            </tr>
+                            <tr>
+                                <td colspan="3">
+                                    <input type="text" id="txtDesigName" placeholder="Name" autocomplete="off" style="width: 95%;" />
+                                    <div id="divDesigList"></div>
+                                </td>
+                            </tr>
+                        </table>
                     </ContentTemplate>
                     <Triggers>
                         <asp:PostBackTrigger ControlID="btnMail" />
@@ -333,6 +342,7 @@
                     <tr>
                         <td>
                             <input type="button" id="btnMail" runat="server" style="display: none;" /><input type="button" id="btnPrint" runat="server" style="display: none;" />
+                            <input type="button" value="Mail" class="NewButton" onclick="MailSend();" /><input type="button" value="Print" class="NewButton" onclick="PrintBookingList();" />
                         </td>
                     </tr>
                 </table>
