@@ -27,7 +27,7 @@ Public Class BookingListTests
     Public Sub ListsOutletsPrimaryBookingsFromTodayToAWeekWithCounts()
         Assert.EndsWith("/Theatre/TheatreBookingList.aspx", _browser.Url)
         Assert.Equal({_outlet.IpBooking, _outlet.OpBooking}, _browser.Bookings())
-        Assert.Contains("ALAN GREY,BETH STONE", _browser.Html)
+        Assert.Contains("ALAN GREY<br />BETH O&#39;STONE</span>", _browser.Html)
         Assert.Contains("DrawDTCntrls('" & DateText(0) & "', '" & DateText(7) & "');", _browser.Html)
         Assert.Equal({2, 1, 1, 1, 1, 1}, {"divtotReq", "divipreq", "divopreq", "divVipreq", "divVvipReq", "divEmerg"}.Select(AddressOf _browser.Count))
     End Sub
@@ -53,6 +53,7 @@ Public Class BookingListTests
         _browser.PostBack("btnshow", Browser.Fields("hidfilter", "IPNO is NULL"))
         Assert.Equal({_outlet.OpBooking}, _browser.Bookings())
         Assert.Contains("$('div[id*=divopreq]').parent().find('.SummaryNote').css('background-color','orange');", _browser.Html)
+        Assert.Equal({2, 1, 1, 1, 1, 1}, {"divtotReq", "divipreq", "divopreq", "divVipreq", "divVvipReq", "divEmerg"}.Select(AddressOf _browser.Count))
         _browser.PostBack("btnshow", Browser.Fields("hidfilter", "PTC_PTTYPE='VV'"))
         Assert.Equal({_outlet.OpBooking}, _browser.Bookings())
         Assert.Contains("$('div[id*=divVvipReq]')", _browser.Html)

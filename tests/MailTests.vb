@@ -71,7 +71,7 @@ Public Class MailTests
         Dim doctors As String = LoadAjax(_browser, "D", "gre")
         Assert.Contains("InsertNurseORDoctors('Dr. Alan Grey','DA" & _outlet.Tag & "','" & _outlet.DoctorEmail & "');", doctors)
         Assert.DoesNotContain("Nomail", doctors)
-        Assert.Contains("InsertNurseORDoctors('CLARA NIGHTINGALE','N" & _outlet.Tag & "','clara@hospital.localhost');", LoadAjax(_browser, "N", "night"))
+        Assert.Contains("InsertNurseORDoctors('CLARA O\u0027NEILL','N" & _outlet.Tag & "','clara@hospital.localhost');"">CLARA <span style='color:red'>o&#39;n</span>EILL</a>", LoadAjax(_browser, "N", "o'n"))
         Assert.Contains("No Data Found", LoadAjax(_browser, "D", "nobody"))
         Assert.Contains("Session Expired", LoadAjax(New Browser, "D", "gre"))
     End Sub

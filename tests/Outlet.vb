@@ -16,9 +16,9 @@ Public Class Outlet
     Public Sub New()
         Execute("INSERT INTO THEATRE VALUES (@p0, 'Theatre One', @p1, @p2), (@p3, 'Other Theatre', @p4, @p2)", "T" & Tag, Code, HoCode, "X" & Tag, "Y" & Tag)
         Execute("INSERT INTO SURMAST VALUES (@p0, 'APPENDECTOMY'), (@p1, 'KNEE REPLACEMENT')", "A" & Tag, "K" & Tag)
-        Execute("INSERT INTO DOCTOR VALUES (@p0, 'Dr. ', 'ALAN GREY', @p4, @p2), (@p1, 'Dr. ', 'BETH STONE', 'beth@hospital.localhost', @p2)," &
+        Execute("INSERT INTO DOCTOR VALUES (@p0, 'Dr. ', 'ALAN GREY', @p4, @p2), (@p1, 'Dr. ', 'BETH O''STONE', 'beth@hospital.localhost', @p2)," &
                 " (@p3, NULL, 'GREGORY NOMAIL', NULL, @p2)", "DA" & Tag, "DB" & Tag, HoCode, "DC" & Tag, DoctorEmail)
-        Execute("INSERT INTO NURSE VALUES (@p0, 'CLARA NIGHTINGALE', 'clara@hospital.localhost', @p1)", "N" & Tag, HoCode)
+        Execute("INSERT INTO NURSE VALUES (@p0, 'CLARA O''NEILL', 'clara@hospital.localhost', @p1)", "N" & Tag, HoCode)
         Execute("INSERT INTO PATIENT VALUES (@p0, 'JOHN SMITH', 'M', '1980-05-03', 'VI'), (@p1, 'MARY JONES', 'F', '1990-01-10', 'VV'), (@p2, 'PETER LATE', 'M', '1970-02-02', 'NO')",
                 PatientNo(1), PatientNo(2), PatientNo(3))
         Dim tomorrow As Date = Date.Today.AddDays(1).AddHours(9)

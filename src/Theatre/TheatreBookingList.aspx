@@ -163,8 +163,8 @@
                                         <%# New GenFunction().GetDateString(If(IsDBNull(Container.DataItem("ScheduledTime")), Nothing, Container.DataItem("ScheduledTime")), "dd/MM/yyyy hh:mm tt")%>
                                         <input type="hidden" id="hidSurdate" runat="server" value='<%# New GenFunction().GetDateString(If(IsDBNull(Container.DataItem("ScheduledTime")), Nothing, Container.DataItem("ScheduledTime")), "dd/MM/yyyy hh:mm:ss tt") %>' />
                                     </td>
-                                    <td class="Showbookingmenu " style="" title='<%# Container.DataItem("Surgon") %>'>
-                                        <span class="spnPatientName " style="width: 70px"><%# Container.DataItem("Surgon").ToString().Replace(",", "<br />")%></span>
+                                    <td class="Showbookingmenu " style="" title='<%# HttpUtility.HtmlEncode(Container.DataItem("Surgon").ToString()) %>'>
+                                        <span class="spnPatientName " style="width: 70px"><%# HttpUtility.HtmlEncode(Container.DataItem("Surgon").ToString()).Replace(",", "<br />")%></span>
                                         <input type="hidden" id="hidSurgon" runat="server" value='<%# Container.DataItem("Surgon") %>' />
                                         <input type="hidden" id="hidDoCode" runat="server" value='<%# Container.DataItem("DO_CODE") %>' />
                                     </td>

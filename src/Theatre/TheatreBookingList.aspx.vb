@@ -124,6 +124,7 @@ Public Class Theatre_TheatreBookingList
                     dtList = New DataTable
                 End If
             End If
+            Dim dtAll As DataTable = dtList
             If dtList.Rows.Count > 0 Then
                 If hidfilter.Value.Length > 0 Then 'based on filter
                     If Trim(hidfilter.Value) = "All" Then
@@ -153,10 +154,11 @@ Public Class Theatre_TheatreBookingList
                                 _genFn.RunScript(Me, "$('div[id*=divVvipReq]').parent().find('.SummaryCount').css('background-color','orange');", True)
                         End Select
                     Else
-                        rptBookingList.DataSource = dtList
+                        rptBookingList.DataSource = New DataTable
                         rptBookingList.DataBind()
                         _genFn.RunScript(Me, "$('input[aria-controls=tblBookingList]').focus();", True)
                         hidFocus.Value = "input[aria-controls=tblBookingList]"
+                        hidfilter.Value = ""
                         Exit Sub
                     End If
                 Else 'no filter ie. total request
@@ -168,16 +170,16 @@ Public Class Theatre_TheatreBookingList
                 hidfilter.Value = ""
                 DivRepeater.Visible = True
 
-                divtotReq.InnerText = dtList.Rows.Count()
-                divVipreq.InnerText = dtList.Select("PTC_PTTYPE='VI'").Count()
+                divtotReq.InnerText = dtAll.Rows.Count()
+                divVipreq.InnerText = dtAll.Select("PTC_PTTYPE='VI'").Count()
                 SpnVip.InnerText = divVipreq.InnerText
-                divVvipReq.InnerText = dtList.Select("PTC_PTTYPE='VV'").Count()
+                divVvipReq.InnerText = dtAll.Select("PTC_PTTYPE='VV'").Count()
                 SpnVVip.InnerText = divVvipReq.InnerText
-                divipreq.InnerText = dtList.Select("IPNO is not NULL").Count()
+                divipreq.InnerText = dtAll.Select("IPNO is not NULL").Count()
                 SpnIp.InnerText = divipreq.InnerText
-                divopreq.InnerText = dtList.Select("IPNO is NULL").Count()
+                divopreq.InnerText = dtAll.Select("IPNO is NULL").Count()
                 SpnOp.InnerText = divopreq.InnerText
-                divEmerg.InnerText = dtList.Select("TBC_EMERGENCY='Y'").Count()
+                divEmerg.InnerText = dtAll.Select("TBC_EMERGENCY='Y'").Count()
                 SpnEmerg.InnerText = divEmerg.InnerText
             Else
                 rptBookingList.DataSource = New DataTable
@@ -219,6 +221,10 @@ Public Class Theatre_TheatreBookingList
         Return CDate(obj).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    Private Shared Function ScriptArg(ByVal obj As Object) As String
+        Return HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(obj.ToString))
+    End Function
+
     <WebMethod(EnableSession:=True)>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
         Dim labBll As New LabResultBLL
@@ -246,9 +252,9 @@ Public Class Theatre_TheatreBookingList
                         strb.AppendLine("<Ul style='white-space: nowrap;'>")
                         For Each row As DataRow In dt.Rows
                             If paramData("Who") = "D" Then
-                                strb.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertNurseORDoctors('" + StrConv(CStr(row("DoctorWithTitle")), VbStrConv.ProperCase) + "','" & row("do_Code") & "','" & row("DOC_EMAIL").ToString.ToLower() & "');" & """>" & Regex.Replace(StrConv(CStr(row("DoctorWithTitle")), VbStrConv.ProperCase), paramData("sFilter").Replace(".", "\."), "<span style='color:red'>" & paramData("sFilter") & "</span>", RegexOptions.IgnoreCase) & "</a></li>")
+                                strb.AppendLine("<li><a href='javascript:void(0)' onclick=""" + "javascript:InsertNurseORDoctors('" + ScriptArg(StrConv(CStr(row("DoctorWithTitle")), VbStrConv.ProperCase)) + "','" & ScriptArg(row("do_Code")) & "','" & ScriptArg(row("DOC_EMAIL").ToString.ToLower()) & "');" & """>" & Regex.Replace(HttpUtility.HtmlEncode(StrConv(CStr(row("DoctorWithTitle")), VbStrConv.ProperCase)), Regex.Escape(HttpUtility.HtmlEncode(paramData("sFilter"))), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")) & "</span>", RegexOptions.IgnoreCase) & "</a></li>")
                             ElseIf paramData("Who") = "N" Then
-                                strb.AppendLine("<li><a href='javascript:void(0)' onclick=""javascript:InsertNurseORDoctors('" & row("NR_NAME") & "','" & row("NR_ID") & "','" & row("NRC_EMAIL") & "');" & """>" & Regex.Replace(row("NR_NAME").ToString, paramData("sFilter").Replace(".", "\."), "<span style='color:red'>" & paramData("sFilter") & "</span>", RegexOptions.IgnoreCase) & "</a></li>")
+                                strb.AppendLine("<li><a href='javascript:void(0)' onclick=""javascript:InsertNurseORDoctors('" & ScriptArg(row("NR_NAME")) & "','" & ScriptArg(row("NR_ID")) & "','" & ScriptArg(row("NRC_EMAIL")) & "');" & """>" & Regex.Replace(HttpUtility.HtmlEncode(row("NR_NAME").ToString), Regex.Escape(HttpUtility.HtmlEncode(paramData("sFilter"))), "<span style='color:red'>" & HttpUtility.HtmlEncode(paramData("sFilter")) & "</span>", RegexOptions.IgnoreCase) & "</a></li>")
                             End If
                         Next
                         strb.AppendLine("</Ul>")
