@@ -1,7 +1,6 @@
 Imports System.Security.Cryptography
 Imports System.Web.HttpContext
 Imports Cylaza.Mediware.CAS.Domain
-Imports Cylaza.Mediware.CAS.Core
 Imports System.Data
 Imports System.Web.UI
 Imports System
@@ -227,12 +226,9 @@ Public Class Theatre_TheatreBookingList
 
     <WebMethod(EnableSession:=True)>
     Public Shared Function LoadAjax(ByVal paramData As Dictionary(Of String, String)) As String
-        Dim labBll As New LabResultBLL
         Dim dt As New DataTable
         Dim strb As New StringBuilder
         Dim _genFn As GenFunction
-        strb.Append("")
-        Dim strIpno As String = ""
         Try
             If Len(HttpContext.Current.Session("UserCode")) <= 0 Then
                 strb.AppendLine("<Ul>")
@@ -337,16 +333,11 @@ Public Class Theatre_TheatreBookingList
     End Function
 
     Private Function HospitalInformationIncReport(ByRef _FileData As String, processType As String) As Boolean
-        Dim dt As New Cylaza.Mediware.CAS.Core.OpConsultDto
-        Dim bllV As New OpConsultBLL
         Dim dtHosp As New DataTable
         Dim hosBll As New HospitalBLL
         dtHosp = hosBll.RetrieveAsDt
-        Dim patbll As New PatientBLL
-        Dim dtPatient As New DataTable
 
         Dim strAddress As String = ""
-        Dim strIpno As String = ""
         _FileData = _FileData.Replace("[HospitalName]", CStr(dtHosp.Rows(0)("HospitalName")))
 
         If processType = "M" Then

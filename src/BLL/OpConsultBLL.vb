@@ -1,4 +1,0 @@
-Namespace Cylaza.Mediware.CAS.Domain
-    Public Class OpConsultBLL
-    End Class
-End Namespace
