@@ -317,8 +317,7 @@ Public Class Theatre_TheatreBookingList
     <WebMethod()>
     Public Shared Function PatientNoConvert(Ptno As String) As String
         Dim bll As New PatientBLL
-        Dim strPt As String = bll.PatientNumberConvert(Ptno.Trim)
-        Return strPt
+        Return bll.PatientNumberConvert(Ptno.Trim)
     End Function
 
     Protected Function CheckIPOP(ByVal obj As Object, Optional objPatType As Object = Nothing) As String
@@ -333,9 +332,8 @@ Public Class Theatre_TheatreBookingList
     End Function
 
     Private Function HospitalInformationIncReport(ByRef _FileData As String, processType As String) As Boolean
-        Dim dtHosp As New DataTable
         Dim hosBll As New HospitalBLL
-        dtHosp = hosBll.RetrieveAsDt
+        Dim dtHosp As DataTable = hosBll.RetrieveAsDt
 
         Dim strAddress As String = ""
         _FileData = _FileData.Replace("[HospitalName]", CStr(dtHosp.Rows(0)("HospitalName")))
@@ -404,7 +402,7 @@ Public Class Theatre_TheatreBookingList
             _FileData = Server.HtmlDecode(readKeyFile.ReadToEnd())
             readKeyFile.Close()
 
-            Dim _isHosp As Boolean = HospitalInformationIncReport(_FileData, processType)
+            Call HospitalInformationIncReport(_FileData, processType)
             _FileData = _FileData.Replace("[Doctor]", HttpUtility.HtmlEncode(hidDesigDesc.Value.Trim))
 
             _bookList += "<div >"
@@ -466,7 +464,7 @@ Public Class Theatre_TheatreBookingList
                 _FileData = _FileData.Replace("[ThankYou]", "Thanking You,")
                 _FileData = _FileData.Replace("[note]", "Please Note")
                 _FileData = _FileData.Replace("[cmnt]", "1. Add this email id to your address book to avoid result going to spam folder.")
-                If _genFn.SendMail(hidEmail.Value.Trim, "Theatre Booking List", _FileData.ToString, "", "") = False Then
+                If _genFn.SendMail(hidEmail.Value.Trim, "Theatre Booking List", _FileData, "", "") = False Then
                     Throw New Exception("Error, Mail not send")
                 End If
                 _genFn.RunScript(Me, "ShowError('Info','Mail has been sent');", True)
