@@ -397,10 +397,10 @@ Public Class Theatre_TheatreBookingList
             Dim _bookList As String = ""
             Dim _selectedRow As String = ""
             Dim strFilePath As String = Server.MapPath("~") + "/html/"
-            Dim _fileError As New System.IO.FileInfo(strFilePath & "TheatreBookList.htm")
-            Dim readKeyFile As System.IO.StreamReader = _fileError.OpenText()
-            _FileData = Server.HtmlDecode(readKeyFile.ReadToEnd())
-            readKeyFile.Close()
+            Dim _templateFile As New System.IO.FileInfo(strFilePath & "TheatreBookList.htm")
+            Dim templateReader As System.IO.StreamReader = _templateFile.OpenText()
+            _FileData = Server.HtmlDecode(templateReader.ReadToEnd())
+            templateReader.Close()
 
             Call HospitalInformationIncReport(_FileData, processType)
             _FileData = _FileData.Replace("[Doctor]", HttpUtility.HtmlEncode(hidDesigDesc.Value.Trim))
