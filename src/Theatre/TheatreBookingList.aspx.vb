@@ -14,7 +14,6 @@ Imports System.IO
 
 Public Class Theatre_TheatreBookingList
     Inherits System.Web.UI.Page
-    Implements System.Web.SessionState.IRequiresSessionState
 
     Protected WithEvents UpdateProgress1 As Global.System.Web.UI.UpdateProgress
     Protected WithEvents BtnLoadHome As Global.System.Web.UI.HtmlControls.HtmlInputButton
